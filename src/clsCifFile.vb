@@ -227,6 +227,7 @@ Public Class clsCifFile
             SalesManCnt = -1
             DealerCnt = -1               'used to end access for multiple sales and dealer contacts
             AddChargeCnt = -1            'keep track of additional charges
+            totalAdditionalCharge = 0
             ' The address lines are fixed at three slots (0 to 2) for the codes D2/D3/D4 and
             ' P2/P3/P4.
             ReDim cifValue.CIF_DX(2)
@@ -351,6 +352,8 @@ Public Class clsCifFile
                                                 ' the last number read, not a count.
                                                 AddChargeCnt = CInt(sCode.Substring(1, 2))
                                                 ReDim Preserve cifValue.CIF_AX(AddChargeCnt)
+                                                ReDim Preserve cifValue.CIF_AXN(AddChargeCnt)
+                                                ReDim Preserve cifValue.CIF_AXS(AddChargeCnt)
                                                 totalAdditionalCharge += CDbl(sInputValue)
                                                 ' Stored as text with a leading "$". For example,
                                                 ' 12.50 is added to the total and kept as "$12.50".
@@ -370,6 +373,8 @@ Public Class clsCifFile
                                                 sInputValue = IIf(sInputValue.Length > 0, sInputValue, "0.00")
                                                 AddChargeCnt = CInt(sCode.Substring(1, 1))
                                                 ReDim Preserve cifValue.CIF_AX(AddChargeCnt)
+                                                ReDim Preserve cifValue.CIF_AXN(AddChargeCnt)
+                                                ReDim Preserve cifValue.CIF_AXS(AddChargeCnt)
                                                 totalAdditionalCharge += CDbl(sInputValue)
                                                 sInputValue = "$" & sInputValue
                                                 cifValue.CIF_AX(AddChargeCnt) = sInputValue

@@ -50,6 +50,14 @@ Public Class clsCreateSifDataSet
         Return True
     End Function
     ''' <summary>
+    ''' The counterpart of OpenADOConnection: closes the ADODB connection and lets go of the
+    ''' catalog.
+    ''' </summary>
+    Public Sub CloseADOConnection()
+        adodbConnection.Close()
+        adoCAT = Nothing
+    End Sub
+    ''' <summary>
     ''' Scans the catalog's tables by name and ends with the default False when none match. adoCAT
     ''' must already be bound by OpenADOConnection.
     ''' </summary>
@@ -1256,6 +1264,7 @@ Public Class clsCreateSifDataSet
             Next
         End With
         OleDbConn.Close()
+        Return True
     End Function
     ''' <summary>
     ''' Writes one row per item from index 0 to SifRecords inclusive, so SifRecords is the last
