@@ -50,7 +50,7 @@ Public Class CifFileTests
 
     <Fact>
     Public Sub ChargesAreTotalledAndListedWithoutZeroAmounts()
-        Dim v As clsCifFile.CIFInfo
+        Dim v As clsCifFile.CIFInfo = Nothing
 
         Assert.Empty(TitlesOf(Sub() v = LoadCif("[CIF V4]", "A1=0.00", "A1N=Free", "A2=7.5", "A2N=Stairs", "A3=12.50").cifValue))
         Assert.Equal("20", cSif.SifTotal.Sif_TotalAdd)
