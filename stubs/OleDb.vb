@@ -8,7 +8,7 @@ Namespace OleDb
 
     Public Class OleDbConnection
         Private ReadOnly connectionString As String
-        Friend Sqlite As SqliteConnection
+        Friend ReadOnly Jet As New ADODB.Connection
 
         Public Sub New()
         End Sub
@@ -18,12 +18,11 @@ Namespace OleDb
         End Sub
 
         Public Sub Open()
-            Sqlite = JetFile.Open(connectionString)
+            Jet.Open(connectionString)
         End Sub
 
         Public Sub Close()
-            If Sqlite IsNot Nothing Then Sqlite.Close()
-            Sqlite = Nothing
+            Jet.Close()
         End Sub
     End Class
 
@@ -64,7 +63,7 @@ Namespace OleDb
 
         ' SQLite binds unnamed parameters to its "?" placeholders in order, as OleDb does.
         Public Function ExecuteNonQuery() As Integer
-            Using cmd As New SqliteCommand(sql, connection.Sqlite)
+            Using cmd As New SqliteCommand(sql, connection.Jet.Sqlite)
                 For Each p As OleDbParameter In Parameters
                     cmd.Parameters.Add(New SqliteParameter With {.Value = p.Value})
                 Next
