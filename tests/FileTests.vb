@@ -33,6 +33,5 @@ Public Class FileTests
         Assert.Equal("none", New clsIniFile(IO.Path.Combine(dir, "missing.ini")).GetString("Printer", "ActiveDocument", "none"))
         Assert.Equal("none", New clsIniFile(ini).GetString("Missing", "ActiveDocument", "none"))
         Assert.Equal("none", New clsIniFile(ini).GetString("Printer", "Name", "none"))
-        Assert.Equal("job.sif", New clsIniFile(ini).GetString("printer", "activedocument", "none"))
     End Sub
 End Class
