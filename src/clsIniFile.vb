@@ -18,11 +18,12 @@ Public Class clsIniFile
         Dim bInSection As Boolean = False
         For Each sLine As String In IO.File.ReadAllLines(strPath)
             sLine = sLine.Trim()
+            Dim iEquals As Integer = InStr(sLine, "=")
             If sLine.StartsWith("[") AndAlso sLine.EndsWith("]") Then
                 bInSection = String.Equals(sLine.Substring(1, sLine.Length - 2).Trim(), section, StringComparison.OrdinalIgnoreCase)
-            ElseIf bInSection AndAlso InStr(sLine, "=") > 0 Then
-                If String.Equals(sLine.Substring(0, InStr(sLine, "=") - 1).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
-                    Return sLine.Substring(InStr(sLine, "=")).Trim()
+            ElseIf bInSection AndAlso iEquals > 0 Then
+                If String.Equals(sLine.Substring(0, iEquals - 1).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
+                    Return sLine.Substring(iEquals).Trim()
                 End If
             End If
         Next
