@@ -204,7 +204,7 @@ Public Class clsCifFile
     End Sub
 
     ''' <summary>
-    ''' Only lines after the exact "[CIF V4]" line are parsed. A parse error stops the load, shows a
+    ''' Only lines after the trimmed "[CIF V4]" line are parsed. A parse error stops the load, shows a
     ''' message box and keeps whatever was filled before it.
     ''' </summary>
     Sub LoadCIF(ByVal sCifFile As String)
@@ -253,8 +253,8 @@ Public Class clsCifFile
                     While sr.Peek <> -1
                         sCompleteLine = sr.ReadLine()
                         If sCompleteLine.Length > 0 Then
-                            ' This comparison is exact, with no trimming, unlike CheckVersion4.
-                            If sCompleteLine = "[CIF V4]" Then
+                            ' The line is trimmed, as in CheckVersion4.
+                            If Trim(sCompleteLine) = "[CIF V4]" Then
                                 bCIFVersion4 = True
                             End If
                             If bCIFVersion4 Then
@@ -517,7 +517,8 @@ Public Class clsCifFile
                         ' Starts at 1, so a charge numbered 0 is counted in the total but never
                         ' listed.
                         For i As Integer = 1 To AddChargeCnt
-                            Dim sAdditionalCharge As String = cifValue.CIF_AX(i)
+                            ' A number with no amount line counts as an empty amount.
+                            Dim sAdditionalCharge As String = If(cifValue.CIF_AX(i), "$0.00")
                             ' Despite its name, this holds the amount text without the "$". For
                             ' example, "$12.50" gives "12.50".
                             Dim sAdditionalChargeDescription As String = sAdditionalCharge.Substring(1).Trim
@@ -544,7 +545,7 @@ Public Class clsCifFile
                 ' cifValue already holds.
                 MsgBox(ex.Message & vbCr & ex.ToString, MsgBoxStyle.Information, "Load CIF error")
             Finally
-
+                sr.Close()
             End Try
         End If
     End Sub

@@ -107,7 +107,7 @@ Public Class clsCreateSifDataSet
                 adoKey = New ADOX.Key
 
                 With adoKey
-                    .Name = "ForeignKeyOpt"
+                    .Name = "ForeignKeyCatalog"
                     .Type = ADOX.KeyTypeEnum.adKeyForeign
                     ' The related table must already exist in the catalog when this table is
                     ' appended. The header table is therefore created before every table that
@@ -1231,39 +1231,43 @@ Public Class clsCreateSifDataSet
     End Function
     Public Function insertImage(ByVal tblName As String) As Boolean
         OleDbConn = New OleDb.OleDbConnection(strDbSource)
-        ' This method has no Try block, so a failure to open the database or read a file surfaces
-        ' to the caller.
-        OleDbConn.Open()
+        ' The Try has no Catch, so a failure to open the database or read a file surfaces to the
+        ' caller.
         Dim str As String
-        With cSif
-            ' The loop runs from 0 to SifRecords inclusive. An item whose SIF_IM is empty or
-            ' Nothing, or names a file that does not exist, is skipped without notice.
-            For Id = 0 To .SifRecords
-                'Insert image into the table
-                str = .SifValue(Id).SIF_IM
-                If str <> "" Then
-                    If File.Exists(str) Then
-                        Dim fs As New FileStream(str, FileMode.Open, FileAccess.Read, FileShare.Read)
-                        Dim sr As New StreamReader(fs)
-                        ' The bound is an upper index, so the array holds exactly fs.Length bytes.
-                        ' For example, a 2048-byte file gives content(2047). An empty file gives
-                        ' content(-1), which is an empty array.
-                        Dim content(fs.Length - 1) As Byte
-                        fs.Read(content, 0, fs.Length)
-                        ' Each picture becomes its own row with only the Pictures column set. The
-                        ' row carries no item number, so it is not linked to the item whose path
-                        ' it came from.
-                        SQLstr = "INSERT INTO " & tblName & " (Pictures) VALUES(?)"
-                        OleDbComm = New OleDb.OleDbCommand(SQLstr, OleDbConn)
-                        ' The size is set to the file length so the whole array is bound. The
-                        ' "@Pic" name plays no part, because OleDb binds by position.
-                        OleDbComm.Parameters.Add("@Pic", OleDb.OleDbType.Binary, fs.Length).Value = content
-                        OleDbComm.ExecuteNonQuery()
+        Try
+            OleDbConn.Open()
+            With cSif
+                ' The loop runs from 0 to SifRecords inclusive. An item whose SIF_IM is empty or
+                ' Nothing, or names a file that does not exist, is skipped without notice.
+                For Id = 0 To .SifRecords
+                    'Insert image into the table
+                    str = .SifValue(Id).SIF_IM
+                    If str <> "" Then
+                        If File.Exists(str) Then
+                            Dim fs As New FileStream(str, FileMode.Open, FileAccess.Read, FileShare.Read)
+                            Dim sr As New StreamReader(fs)
+                            ' The bound is an upper index, so the array holds exactly fs.Length bytes.
+                            ' For example, a 2048-byte file gives content(2047). An empty file gives
+                            ' content(-1), which is an empty array.
+                            Dim content(fs.Length - 1) As Byte
+                            fs.Read(content, 0, fs.Length)
+                            ' Each picture becomes its own row with only the Pictures column set. The
+                            ' row carries no item number, so it is not linked to the item whose path
+                            ' it came from.
+                            SQLstr = "INSERT INTO " & tblName & " (Pictures) VALUES(?)"
+                            OleDbComm = New OleDb.OleDbCommand(SQLstr, OleDbConn)
+                            ' The size is set to the file length so the whole array is bound. The
+                            ' "@Pic" name plays no part, because OleDb binds by position.
+                            OleDbComm.Parameters.Add("@Pic", OleDb.OleDbType.Binary, fs.Length).Value = content
+                            sr.Close()
+                            OleDbComm.ExecuteNonQuery()
+                        End If
                     End If
-                End If
-            Next
-        End With
-        OleDbConn.Close()
+                Next
+            End With
+        Finally
+            OleDbConn.Close()
+        End Try
         Return True
     End Function
     ''' <summary>
@@ -1635,50 +1639,54 @@ Public Class clsCreateSifDataSet
         Dim addtl, oinc As String
         OleDbConn = New OleDb.OleDbConnection(strDbSource)
 
-        OleDbConn.Open()
-        With cSif
-            ' The two order totals are derived as TS plus Add and TP plus Add. For example, TS
-            ' "100.50" and Add "20" give 120.5, which is bound as the text "120.5". CDbl follows
-            ' the current culture and throws on empty or non-numeric text. This method has no Try
-            ' block, so such an error reaches the caller.
-            addtl = CDbl(.SifTotal.SIF_TotalTS) + CDbl(.SifTotal.Sif_TotalAdd)
-            oinc = CDbl(.SifTotal.SIF_TotalTP) + CDbl(.SifTotal.Sif_TotalAdd)
-            ' ID and SIF_ID are both the literal '1': one totals row per quote, linked to the
-            ' single header row. The last three placeholders take addtl, oinc, SIF_TotalONs and
-            ' SIF_TotalODs in that order. addtl and oinc fill the two _Order columns, and the ONs
-            ' and ODs fill SIF_TotalOptions and SIF_TotalOptionDescr.
-            SQLstr = "INSERT INTO " & tblName & " (ID, SIF_ID, " & _
-                      .SIF_TotalVO & ", " & .SIF_TotalWT & ", " & _
-                      .SIF_TotalTL & ", " & .SIF_TotalDisc & ", " & _
-                      .SIF_TotalTS & ", " & .SIF_TotalSM & ", " & _
-                      .SIF_TotalTP & ", " & .SIF_TotalPP & ", " & _
-                      .SIF_TotalMG & ", " & .SIF_TotalMP & ", " & _
-                      .SIF_TotalAdd & ", " & .SIF_TotalTS_Order & ", " & _
-                      .Sif_TotalTP_Order & ", " & .SIF_TotalOptions & ", " & _
-                      .SIF_TotalOptionDescr & ") VALUES ('1', '1', " & _
-                      "?, ?, ?, ?, ?, " & _
-                      "?, ?, ?, ?, ?, " & _
-                      "?, ?, ?, ?, ?)"
+        Try
+            OleDbConn.Open()
+            With cSif
+                ' The two order totals are derived as TS plus Add and TP plus Add. For example, TS
+                ' "100.50" and Add "20" give 120.5, which is bound as the text "120.5". CDbl follows
+                ' the current culture and throws on empty or non-numeric text. The Try has no Catch,
+                ' so such an error reaches the caller.
+                addtl = CDbl(.SifTotal.SIF_TotalTS) + CDbl(.SifTotal.Sif_TotalAdd)
+                oinc = CDbl(.SifTotal.SIF_TotalTP) + CDbl(.SifTotal.Sif_TotalAdd)
+                ' ID and SIF_ID are both the literal '1': one totals row per quote, linked to the
+                ' single header row. The last three placeholders take addtl, oinc, SIF_TotalONs and
+                ' SIF_TotalODs in that order. addtl and oinc fill the two _Order columns, and the ONs
+                ' and ODs fill SIF_TotalOptions and SIF_TotalOptionDescr.
+                SQLstr = "INSERT INTO " & tblName & " (ID, SIF_ID, " & _
+                          .SIF_TotalVO & ", " & .SIF_TotalWT & ", " & _
+                          .SIF_TotalTL & ", " & .SIF_TotalDisc & ", " & _
+                          .SIF_TotalTS & ", " & .SIF_TotalSM & ", " & _
+                          .SIF_TotalTP & ", " & .SIF_TotalPP & ", " & _
+                          .SIF_TotalMG & ", " & .SIF_TotalMP & ", " & _
+                          .SIF_TotalAdd & ", " & .SIF_TotalTS_Order & ", " & _
+                          .Sif_TotalTP_Order & ", " & .SIF_TotalOptions & ", " & _
+                          .SIF_TotalOptionDescr & ") VALUES ('1', '1', " & _
+                          "?, ?, ?, ?, ?, " & _
+                          "?, ?, ?, ?, ?, " & _
+                          "?, ?, ?, ?, ?)"
 
-            OleDbComm = New OleDb.OleDbCommand(SQLstr, OleDbConn)
-            AddValueParameter(.SifTotal.SIF_TotalVO)
-            AddValueParameter(.SifTotal.SIF_TotalWT)
-            AddValueParameter(.SifTotal.SIF_TotalTL)
-            AddValueParameter(.SifTotal.SIF_TotalDisc)
-            AddValueParameter(.SifTotal.SIF_TotalTS)
-            AddValueParameter(.SifTotal.SIF_TotalSM)
-            AddValueParameter(.SifTotal.SIF_TotalTP)
-            AddValueParameter(.SifTotal.SIF_TotalPP)
-            AddValueParameter(.SifTotal.SIF_TotalMG)
-            AddValueParameter(.SifTotal.SIF_TotalMP)
-            AddValueParameter(.SifTotal.Sif_TotalAdd)
-            AddValueParameter(addtl)
-            AddValueParameter(oinc)
-            AddValueParameter(.SifTotal.SIF_TotalONs)
-            AddValueParameter(.SifTotal.SIF_TotalODs)
-            iCount = OleDbComm.ExecuteNonQuery()
+                OleDbComm = New OleDb.OleDbCommand(SQLstr, OleDbConn)
+                AddValueParameter(.SifTotal.SIF_TotalVO)
+                AddValueParameter(.SifTotal.SIF_TotalWT)
+                AddValueParameter(.SifTotal.SIF_TotalTL)
+                AddValueParameter(.SifTotal.SIF_TotalDisc)
+                AddValueParameter(.SifTotal.SIF_TotalTS)
+                AddValueParameter(.SifTotal.SIF_TotalSM)
+                AddValueParameter(.SifTotal.SIF_TotalTP)
+                AddValueParameter(.SifTotal.SIF_TotalPP)
+                AddValueParameter(.SifTotal.SIF_TotalMG)
+                AddValueParameter(.SifTotal.SIF_TotalMP)
+                AddValueParameter(.SifTotal.Sif_TotalAdd)
+                AddValueParameter(addtl)
+                AddValueParameter(oinc)
+                AddValueParameter(.SifTotal.SIF_TotalONs)
+                AddValueParameter(.SifTotal.SIF_TotalODs)
+                iCount = OleDbComm.ExecuteNonQuery()
 
-        End With
+            End With
+        Finally
+            OleDbConn.Close()
+        End Try
         ' bAns becomes True only after ExecuteNonQuery returns. Any failure before that leaves the
         ' method through an exception, not through a False result.
         bAns = True

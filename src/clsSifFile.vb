@@ -371,6 +371,8 @@ Public Class clsSifFile
                         If Arguments IsNot Nothing Then
                             Arguments = ReplaceSingleQuotes(Arguments)
                         End If
+                    Else
+                        Command = ""
                     End If
 
                     Select Case Command
@@ -1097,6 +1099,7 @@ Public Class clsSifFile
 
             Dim picImage As System.Drawing.Image = System.Drawing.Image.FromFile(Filename)
             picImage.Save(NewFilename, DesiredFormat)
+            picImage.Dispose()
         Catch ex As Exception
             Throw ex
         End Try

@@ -74,10 +74,19 @@ Namespace ADOX
                 parts.Add(JetFile.Quote(col.Name) & " " & col.SqlType())
             Next
             For Each k As Key In table.Keys
+                ' Jet keeps one relationship of a name in a database.
+                If k.Type = KeyTypeEnum.adKeyForeign AndAlso RelationExists(k.Name) Then Throw New COMException("Relationship '" & k.Name & "' already exists.")
                 parts.Add(k.Constraint())
             Next
             JetFile.Run(conn, "CREATE TABLE " & JetFile.Quote(table.Name) & " (" & String.Join(", ", parts) & ")")
         End Sub
+
+        Private Function RelationExists(ByVal name As String) As Boolean
+            Using cmd As New SqliteCommand("SELECT count(*) FROM sqlite_master WHERE sql LIKE ?", conn)
+                cmd.Parameters.Add(New SqliteParameter With {.Value = "%CONSTRAINT " & JetFile.Quote(name) & " FOREIGN KEY%"})
+                Return CLng(cmd.ExecuteScalar()) > 0
+            End Using
+        End Function
     End Class
 
     Public Class Table
@@ -138,7 +147,7 @@ Namespace ADOX
             Dim own As String = String.Join(", ", Columns.Select(Function(c) JetFile.Quote(c.Name)))
             If Type = KeyTypeEnum.adKeyPrimary Then Return "PRIMARY KEY (" & own & ")"
             Dim related As String = String.Join(", ", Columns.Select(Function(c) JetFile.Quote(c.RelatedColumn)))
-            Return "FOREIGN KEY (" & own & ") REFERENCES " & JetFile.Quote(RelatedTable) & " (" & related & ")"
+            Return "CONSTRAINT " & JetFile.Quote(Name) & " FOREIGN KEY (" & own & ") REFERENCES " & JetFile.Quote(RelatedTable) & " (" & related & ")"
         End Function
     End Class
 

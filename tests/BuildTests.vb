@@ -75,6 +75,15 @@ Public Class BuildTests
     End Sub
 
     <Fact>
+    Public Sub TheTotalsInsertClosesTheDatabase()
+        Assert.True(Build(dir, Sample("sample.sif"), Sample("sample.cif")))
+
+        ' The totals row is there already, so a second one breaks the key.
+        Assert.ThrowsAny(Of Exception)(Function() New clsCreateSifDataSet().InsertValueIntoSifTotalTable(strSifTotalTable))
+        Assert.Equal(0, OpenHandles(DbFile()))
+    End Sub
+
+    <Fact>
     Public Sub CatalogTableIsKeyedOnManufacturerCodeAndLinkedToTheHead()
         Assert.True(Build(dir, Sample("sample.sif"), Sample("sample.cif")))
 
@@ -102,6 +111,7 @@ Public Class BuildTests
         Assert.True(Build(dir, {"PN=DESK", "RN=1", "QT=1", "IM=" & picture}, Sample("sample.cif")))
 
         Assert.True(New clsCreateSifDataSet().insertImage(strSIFMasterTable))
+        Assert.Equal(0, OpenHandles(picture))
         Using conn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & DbFile())
             conn.Open()
             Dim stored = New Mono.Data.Sqlite.SqliteCommand("SELECT Pictures FROM SifMaster WHERE Record_Number IS NULL", conn).ExecuteScalar()
@@ -112,10 +122,10 @@ Public Class BuildTests
     <Fact>
     Public Sub CopiedElementRowsEqualTheElementTable()
         Assert.True(Build(dir, Sample("sample.sif"), Sample("sample.cif")))
-        Dim cCreate As New clsCreateSifDataSet
+        ' A second table made by CreateSifElementTable would repeat its relationship's name.
+        Rows("CREATE TABLE SifElementCopy AS SELECT * FROM SifElement WHERE 0")
 
-        Assert.True(cCreate.CreateSifElementTable("SifElementCopy"))
-        Assert.True(cCreate.Copy_InsertValueIntoSIFElementTable("SifElementCopy"))
+        Assert.True(New clsCreateSifDataSet().Copy_InsertValueIntoSIFElementTable("SifElementCopy"))
         Dim copied = Rows("SELECT * FROM SifElementCopy ORDER BY Line_Number")
         Assert.Equal(2, copied.Count)
         Assert.Equal(Rows("SELECT * FROM SifElement ORDER BY Line_Number"), copied)

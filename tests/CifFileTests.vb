@@ -56,6 +56,11 @@ Public Class CifFileTests
         Assert.Equal("20", cSif.SifTotal.Sif_TotalAdd)
         Assert.Equal("$7.5" & vbCrLf & "$12.50", v.CIF_AX_X)
         Assert.Equal("Stairs" & vbCrLf, v.CIF_AXN_X)
+
+        ' A charge number left out is no charge.
+        Assert.Empty(TitlesOf(Sub() v = LoadCif("[CIF V4]", "A1=5", "A1N=Freight", "A3=7", "A3N=Crating").cifValue))
+        Assert.Equal("12", cSif.SifTotal.Sif_TotalAdd)
+        Assert.Equal({"$5" & vbCrLf & "$7", "Freight" & vbCrLf & "Crating"}, {v.CIF_AX_X, v.CIF_AXN_X})
     End Sub
 
     <Fact>

@@ -86,6 +86,16 @@ Friend Module Helpers
         Return result
     End Function
 
+    ''' <summary>
+    ''' How many of this process's open files are the file at path (read from /proc).
+    ''' </summary>
+    Function OpenHandles(ByVal path As String) As Integer
+        Dim find As New ProcessStartInfo("find", "/proc/" & Process.GetCurrentProcess().Id & "/fd -lname " & path) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(find)
+            Return p.StandardOutput.ReadToEnd().Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Length
+        End Using
+    End Function
+
     Function Cell(ByVal sql As String) As String
         Return Rows(sql)(0)(0)
     End Function

@@ -33,6 +33,14 @@ Public Class SifFileTests
     End Sub
 
     <Fact>
+    Public Sub BlankLinesRunNoLineAgain()
+        Dim sif As clsSifFile = LoadSif("PN=A", "", "ON=C1", "", "OD=D1", "PN=B", "")
+
+        Assert.Equal({"A", "B"}, sif.SifValue.Select(Function(v) v.SIF_PN))
+        Assert.Equal(0, sif.SifValue(0).SifOptionCnt)
+    End Sub
+
+    <Fact>
     Public Sub EmptyValuesTakeTheirDefaultsAndOnlyTA1IsTaxable()
         Dim sif As clsSifFile = LoadSif("PN=A", "WT=", "QT=", "PL=", "SP=", "BP=", "DD=", "TA=", "PN=B", "TA=1", "PN=C", "TA=yes")
         Dim v As clsSifFile.SifInfo = sif.SifValue(0)
