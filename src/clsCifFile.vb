@@ -214,8 +214,8 @@ Public Class clsCifFile
             Dim iPointer As Integer
             Dim sCode As String
             Dim sCompleteLine As String, sInputValue As String
-            Dim SRSDate As String, SRIDate As String
-            Dim CRDate As String, CIDate As String
+            Dim sDay As String
+            Dim sYear As String, sMonth As String
             Dim iCNT As Integer
             Dim sr As New StreamReader(sCifFile)
             sCode = ""
@@ -479,18 +479,18 @@ Public Class clsCifFile
                                         ' The value must be at least 8 characters, read as
                                         ' yyyyMMdd and rewritten as MM-dd-yyyy. Shorter values end
                                         ' the load through the error handler.
-                                        CRDate = sInputValue.Substring(0, 4)
-                                        CIDate = sInputValue.Substring(4, 2)
-                                        SRSDate = sInputValue.Substring(6, 2)
-                                        cifValue.CIF_RD = CIDate & "-" & SRSDate & "-" & CRDate
+                                        sYear = sInputValue.Substring(0, 4)
+                                        sMonth = sInputValue.Substring(4, 2)
+                                        sDay = sInputValue.Substring(6, 2)
+                                        cifValue.CIF_RD = sMonth & "-" & sDay & "-" & sYear
                                     ElseIf sCode = "RI=" Then
 
 
                                         ' Same yyyyMMdd to MM-dd-yyyy conversion as the ship date.
-                                        CRDate = sInputValue.Substring(0, 4)
-                                        CIDate = sInputValue.Substring(4, 2)
-                                        SRSDate = sInputValue.Substring(6, 2)
-                                        cifValue.CIF_RI = CIDate & "-" & SRSDate & "-" & CRDate
+                                        sYear = sInputValue.Substring(0, 4)
+                                        sMonth = sInputValue.Substring(4, 2)
+                                        sDay = sInputValue.Substring(6, 2)
+                                        cifValue.CIF_RI = sMonth & "-" & sDay & "-" & sYear
 
 
                                     ElseIf sCode = "TN=" Then
@@ -519,14 +519,14 @@ Public Class clsCifFile
                         For i As Integer = 1 To AddChargeCnt
                             ' A number with no amount line counts as an empty amount.
                             Dim sAdditionalCharge As String = If(cifValue.CIF_AX(i), "$0.00")
-                            ' Despite its name, this holds the amount text without the "$". For
+                            ' The amount text without the "$". For
                             ' example, "$12.50" gives "12.50".
-                            Dim sAdditionalChargeDescription As String = sAdditionalCharge.Substring(1).Trim
+                            Dim sAdditionalChargeAmount As String = sAdditionalCharge.Substring(1).Trim
                             Dim dAdditionalCharge As Double = CDbl(sAdditionalCharge)
                             ' Only non-empty, nonzero charges are listed. The amount and
                             ' description lists get one CrLf line each per charge, so they stay
                             ' line-aligned.
-                            If sAdditionalChargeDescription <> "" And dAdditionalCharge <> 0.0 Then
+                            If sAdditionalChargeAmount <> "" And dAdditionalCharge <> 0.0 Then
                                 If cifValue.CIF_AX_X = "" Then
                                     cifValue.CIF_AX_X = sAdditionalCharge
                                     cifValue.CIF_AXN_X = cifValue.CIF_AXN(i)
@@ -556,15 +556,13 @@ Public Class clsCifFile
     ''' </summary>
     Private Function CheckVersion4(ByVal sCIFFile As String) As Boolean
         Dim sCompleteLine As String
-        Dim bolCIFVersion4 As Boolean
 
         Dim reader As New StreamReader(sCIFFile)
         While reader.Peek <> -1
             With reader
                 sCompleteLine = .ReadLine().Trim
-                ' UCase leaves the literal unchanged, so only an upper-case "[CIF V4]" line
-                ' matches.
-                If sCompleteLine = UCase("[CIF V4]") Then
+                ' Only an upper-case "[CIF V4]" line matches.
+                If sCompleteLine = "[CIF V4]" Then
                     reader.Close()
                     Return True
                 End If
