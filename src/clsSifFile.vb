@@ -364,7 +364,7 @@ Public Class clsSifFile
                     If sifRec.Length > 0 Then
                         ' The command is the first three characters, upper-cased, so "pn=" matches
                         ' "PN=". The value is the rest of the line, trimmed.
-                        Arguments = Microsoft.VisualBasic.Trim(sifRec.Substring(3))
+                        Arguments = Trim(sifRec.Substring(3))
                         Command = sifRec.Substring(0, 3)
                         Command = UCase(Command)
 
@@ -785,7 +785,7 @@ Public Class clsSifFile
         ' This is the upper index, not a count. It is -1 when the file has no items.
         SifRecords = Record_idx
 
-        Dim i As Integer = 0, i_od As Integer = 0, tmpIndex As Integer = 0
+        Dim maxONLength As Integer = 0, maxODLength As Integer = 0, argLength As Integer = 0
         Dim ODdiv, ONDIVFormat, ODONDIVFormat As String
 
         ' This gap separates the code column from the description column.
@@ -797,20 +797,20 @@ Public Class clsSifFile
                 For k As Integer = 0 To SifValue(j).SifOptionCnt
                     arg = SifValue(j).SIF_ON(k)
                     If arg <> "" Then
-                        tmpIndex = arg.Length
-                        If i < tmpIndex Then i = tmpIndex
+                        argLength = arg.Length
+                        If maxONLength < argLength Then maxONLength = argLength
                     End If
                 Next
             End If
         Next
-        tmpIndex = 0
+        argLength = 0
         For j1 As Integer = 0 To Record_idx
             If SifValue(j1).SifOptionCnt >= 0 Then
                 For k1 As Integer = 0 To SifValue(j1).SifOptionCnt
                     arg = SifValue(j1).SIF_OD(k1)
                     If arg <> "" Then
-                        tmpIndex = arg.Length
-                        If i_od < tmpIndex Then i_od = tmpIndex
+                        argLength = arg.Length
+                        If maxODLength < argLength Then maxODLength = argLength
                     End If
                 Next
             End If
@@ -819,8 +819,8 @@ Public Class clsSifFile
 
         ' Columns are left-aligned and padded to the longest value plus 5 spaces. For example, a
         ' longest code of 8 and a longest description of 20 give "{0,-13}{1,-25}".
-        ONDIVFormat = "{0,-" + (i + ONOD_Space).ToString + "}"
-        ODdiv = "{1,-" + (i_od + ONOD_Space).ToString + "}"
+        ONDIVFormat = "{0,-" + (maxONLength + ONOD_Space).ToString + "}"
+        ODdiv = "{1,-" + (maxODLength + ONOD_Space).ToString + "}"
         ODONDIVFormat = ONDIVFormat + ODdiv
 
         Dim ODONstr As String
@@ -1006,8 +1006,8 @@ Public Class clsSifFile
         For i2 = 0 To m
             ' Empty codes become a single space so no element is empty when sorted. The blank
             ' check in the callers removes them later.
-            If SortedOptionArray(CInt(i2)) = "" Then
-                array1(CInt(i2)) = Space(1)
+            If SortedOptionArray(i2) = "" Then
+                array1(i2) = Space(1)
             Else
                 array1(i2) = SortedOptionArray(i2)
             End If
@@ -1016,17 +1016,14 @@ Public Class clsSifFile
         For j2 = 0 To n
             ' Blank descriptions also become a single space.
             If Len(Trim(SortedOptionDescrArray(j2))) = 0 Or SortedOptionDescrArray(j2) = "" Then
-                array2(CInt(j2)) = Space(1)
+                array2(j2) = Space(1)
             Else
                 array2(j2) = SortedOptionDescrArray(j2)
             End If
         Next
 
 
-        Dim first_int As Long = LBound(array1)
-        Dim last_int As Long = UBound(array1)
-
-        Call QuickSort(array1, array2, first_int, last_int)
+        Call QuickSort(array1, array2, LBound(array1), UBound(array1))
 
         ' Duplicates are removed after sorting because RemoveDups merges only neighbouring equal
         ' codes.
@@ -1050,13 +1047,13 @@ Public Class clsSifFile
     ''' <summary>
     ''' Index 0 is copied unconditionally, so strings must hold at least one element.
     ''' </summary>
-    Public Function RemoveDups(ByVal strings() As String, ByVal tmpAray2() As String) As String()
+    Public Function RemoveDups(ByVal strings() As String, ByVal descriptions() As String) As String()
         Dim newArray(UBound(strings)) As String
         Dim newArray2(UBound(strings)) As String
         Dim current, i As Integer
 
         newArray(0) = strings(0)
-        newArray2(0) = tmpAray2(0)
+        newArray2(0) = descriptions(0)
         current = 0
 
         For i = 1 To (UBound(strings))
@@ -1066,7 +1063,7 @@ Public Class clsSifFile
             If newArray(current) <> strings(i) Then
                 current = current + 1
                 newArray(current) = strings(i)
-                newArray2(current) = tmpAray2(i)
+                newArray2(current) = descriptions(i)
             End If
 
         Next i
@@ -1076,13 +1073,13 @@ Public Class clsSifFile
         ' Arrays are references, so these writes reach the caller's array. The ReDim below only
         ' rebinds the local parameter, so the caller's array keeps its full length with the kept
         ' descriptions packed at the front.
-        For i = 0 To UBound(tmpAray2)
-            tmpAray2(i) = newArray2(i)
+        For i = 0 To UBound(descriptions)
+            descriptions(i) = newArray2(i)
         Next
 
         ' The caller never sees this shorter array, so it must stop reading at the upper bound of
         ' the returned code array.
-        ReDim Preserve tmpAray2(current)
+        ReDim Preserve descriptions(current)
 
 
         RemoveDups = newArray
