@@ -1233,7 +1233,7 @@ Public Class clsCreateSifDataSet
         OleDbConn = New OleDb.OleDbConnection(strDbSource)
         ' The Try has no Catch, so a failure to open the database or read a file surfaces to the
         ' caller.
-        Dim str As String
+        Dim sPicturePath As String
         Try
             OleDbConn.Open()
             With cSif
@@ -1241,10 +1241,10 @@ Public Class clsCreateSifDataSet
                 ' Nothing, or names a file that does not exist, is skipped without notice.
                 For Id = 0 To .SifRecords
                     'Insert image into the table
-                    str = .SifValue(Id).SIF_IM
-                    If str <> "" Then
-                        If File.Exists(str) Then
-                            Dim fs As New FileStream(str, FileMode.Open, FileAccess.Read, FileShare.Read)
+                    sPicturePath = .SifValue(Id).SIF_IM
+                    If sPicturePath <> "" Then
+                        If File.Exists(sPicturePath) Then
+                            Dim fs As New FileStream(sPicturePath, FileMode.Open, FileAccess.Read, FileShare.Read)
                             Dim sr As New StreamReader(fs)
                             ' The bound is an upper index, so the array holds exactly fs.Length bytes.
                             ' For example, a 2048-byte file gives content(2047). An empty file gives
@@ -1634,9 +1634,9 @@ Public Class clsCreateSifDataSet
     End Function
 
     Public Function InsertValueIntoSifTotalTable(ByVal tblName As String) As Boolean
-        ' addtl and oinc are strings, so each Double sum is turned back into text before it is
-        ' bound.
-        Dim addtl, oinc As String
+        ' totalSellOrder and totalPurchaseOrder are strings, so each Double sum is turned back into
+        ' text before it is bound.
+        Dim totalSellOrder, totalPurchaseOrder As String
         OleDbConn = New OleDb.OleDbConnection(strDbSource)
 
         Try
@@ -1646,12 +1646,12 @@ Public Class clsCreateSifDataSet
                 ' "100.50" and Add "20" give 120.5, which is bound as the text "120.5". CDbl follows
                 ' the current culture and throws on empty or non-numeric text. The Try has no Catch,
                 ' so such an error reaches the caller.
-                addtl = CDbl(.SifTotal.SIF_TotalTS) + CDbl(.SifTotal.Sif_TotalAdd)
-                oinc = CDbl(.SifTotal.SIF_TotalTP) + CDbl(.SifTotal.Sif_TotalAdd)
+                totalSellOrder = CDbl(.SifTotal.SIF_TotalTS) + CDbl(.SifTotal.Sif_TotalAdd)
+                totalPurchaseOrder = CDbl(.SifTotal.SIF_TotalTP) + CDbl(.SifTotal.Sif_TotalAdd)
                 ' ID and SIF_ID are both the literal '1': one totals row per quote, linked to the
-                ' single header row. The last three placeholders take addtl, oinc, SIF_TotalONs and
-                ' SIF_TotalODs in that order. addtl and oinc fill the two _Order columns, and the ONs
-                ' and ODs fill SIF_TotalOptions and SIF_TotalOptionDescr.
+                ' single header row. The last four placeholders take totalSellOrder, totalPurchaseOrder,
+                ' SIF_TotalONs and SIF_TotalODs in that order. The two order totals fill the two _Order
+                ' columns, and the ONs and ODs fill SIF_TotalOptions and SIF_TotalOptionDescr.
                 SQLstr = "INSERT INTO " & tblName & " (ID, SIF_ID, " & _
                           .SIF_TotalVO & ", " & .SIF_TotalWT & ", " & _
                           .SIF_TotalTL & ", " & .SIF_TotalDisc & ", " & _
@@ -1677,8 +1677,8 @@ Public Class clsCreateSifDataSet
                 AddValueParameter(.SifTotal.SIF_TotalMG)
                 AddValueParameter(.SifTotal.SIF_TotalMP)
                 AddValueParameter(.SifTotal.Sif_TotalAdd)
-                AddValueParameter(addtl)
-                AddValueParameter(oinc)
+                AddValueParameter(totalSellOrder)
+                AddValueParameter(totalPurchaseOrder)
                 AddValueParameter(.SifTotal.SIF_TotalONs)
                 AddValueParameter(.SifTotal.SIF_TotalODs)
                 iCount = OleDbComm.ExecuteNonQuery()
