@@ -243,7 +243,6 @@ Public Class clsCifFile
                 If iLineCnt = 0 Then
                     cifValue.CIF_RD = Date.Today.ToString("d")
                     cifValue.CIF_RI = Date.Today.ToString("d")
-                    sr.Close()
                     Exit Sub
                 End If
 
@@ -519,8 +518,7 @@ Public Class clsCifFile
                         For i As Integer = 1 To AddChargeCnt
                             ' A number with no amount line counts as an empty amount.
                             Dim sAdditionalCharge As String = If(cifValue.CIF_AX(i), "$0.00")
-                            ' The amount text without the "$". For
-                            ' example, "$12.50" gives "12.50".
+                            ' The amount text without the "$": "$12.50" gives "12.50".
                             Dim sAdditionalChargeAmount As String = sAdditionalCharge.Substring(1).Trim
                             Dim dAdditionalCharge As Double = CDbl(sAdditionalCharge)
                             ' Only non-empty, nonzero charges are listed. The amount and
@@ -539,7 +537,6 @@ Public Class clsCifFile
                     End If
 
                 End If
-                sr.Close()
             Catch ex As Exception
                 ' The error is shown and swallowed. Callers get no exception and must rely on what
                 ' cifValue already holds.
